@@ -61,7 +61,7 @@ Public Class Form1
             Current_WZ_TrnID = Parameters
         End If
 
-        Application.DoEvents()
+        System.Windows.Forms.Application.DoEvents()
 
         AppGuidKey = Guid.NewGuid.ToString()
 

@@ -15,19 +15,19 @@ create operator + (leftarg = text, rightarg = text, function = tekst_plus);
 -- jedna sekwencja dla wszystkich ID; próbka używa ID poniżej 1000
 create sequence id start 1000;
 
-create table Towary (Twr_TwrID int primary key default nextval('id'), Twr_Kod text, Twr_Nazwa text, Twr_JM text);
-create table Kontrahenci (Knt_KntID int primary key default nextval('id'), Knt_Kod text, Knt_Nazwa1 text);
-create table ProdReceptury (PdR_PdRId int primary key default nextval('id'), PdR_TwrId int, PdR_Kod text, PdR_Nazwa text, PdR_Domyslna int);
+create table Towary (Twr_TwrID int primary key, Twr_Kod text, Twr_Nazwa text, Twr_JM text);
+create table Kontrahenci (Knt_KntID int primary key, Knt_Kod text, Knt_Nazwa1 text);
+create table ProdReceptury (PdR_PdRId int primary key, PdR_TwrId int, PdR_Kod text, PdR_Nazwa text, PdR_Domyslna int);
 
 -- dokumenty magazynowe: 307 PZ, 306 WZ, 317 PWP
-create table TraNag (TrN_TrNID int primary key default nextval('id'), TrN_TypDokumentu int, TrN_Bufor int default 0,
+create table TraNag (TrN_TrNID int primary key, TrN_TypDokumentu int, TrN_Bufor int default 0,
   TrN_NumerPelny text, TrN_DataDok date, TrN_DataWys date, TrN_DataSprzedazy date, TrN_MagZrdId int,
   TrN_PodID int, TrN_PodNazwa1 text);
 -- pozycje; TrE_ProdTrEId: pozycja produktu PWP, której składnikiem jest ta pozycja
-create table TraElem (TrE_TrEID int primary key default nextval('id'), TrE_TrNId int, TrE_ProdTrEId int, TrE_TwrId int,
+create table TraElem (TrE_TrEID int primary key, TrE_TrNId int, TrE_ProdTrEId int, TrE_TwrId int,
   TrE_TwrKod text, TrE_TwrNazwa text, TrE_Jm text, TrE_IloscJM numeric(15,4), TrE_CenaWWD numeric(15,2));
 -- dostawy pozycji; wiersz z TrS_TrSIdDost = TrS_TrSID to sama dostawa (przyjęcie), inny z niej pobiera
-create table TraSElem (TrS_TrSID int primary key default nextval('id'), TrS_TrEId int, TrS_TrSIdDost int,
+create table TraSElem (TrS_TrSID int primary key, TrS_TrEId int, TrS_TrSIdDost int,
   TrS_Ilosc numeric(15,4), TrS_Wartosc numeric(15,2), TrS_WyborDostaw int);
 create table TraSElemCechy (TsC_TrSID int primary key,
   TsC_Cecha1_Kod text, TsC_Cecha1_Wartosc text, TsC_Cecha1_DeAId int,

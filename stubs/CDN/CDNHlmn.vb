@@ -280,9 +280,10 @@ Namespace CDNHlmn
         Friend Sub New(pElement As ElementHaMag, pW As DataRow)
             MyBase.New(pElement.Sesja, pW)
             Element = pElement
-            Cechy = Sesja.Tabela("TraSElemCechy").Rows.Find(TrSID)
+            Dim t As DataTable = Sesja.Tabela("TraSElemCechy")
+            Cechy = t.Rows.Find(TrSID)
             If W.RowState = DataRowState.Added Then
-                Cechy = Cechy.Table.Rows.Add(TrSID)
+                Cechy = t.Rows.Add(TrSID)
             ElseIf Ilosc <> 0 Then
                 Cena = W("TrS_Wartosc") / Ilosc
             End If

@@ -89,7 +89,8 @@ Public Class JKDGV_Class
                 DGV.ContextMenuStrip.Items.Add(m)
             End If
         Next
-        If pKolumna_CheckBox Then DGV.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = "Column_CheckBox", .HeaderText = ""})
+        'kolumna tylko do odczytu: zaznaczenie zmienia Zaznacz (pod Mono edycja komórki nadpisywała je przy zmianie bieżącej komórki)
+        If pKolumna_CheckBox Then DGV.Columns.Add(New DataGridViewCheckBoxColumn With {.Name = "Column_CheckBox", .HeaderText = "", .ReadOnly = True})
         AddHandler pButton_Odswiez.Click, Sub() Odswiez_DGV(True, Nothing, False)
         'zaznaczenie przy CellMouseDown, czyli zanim formatka dostanie CellMouseClick
         AddHandler DGV.CellMouseDown, AddressOf Zaznacz

@@ -65,8 +65,10 @@ insert into TraSElem values (101, 11, 101, 10, 1500, 0), (102, 12, 102, 40, 800,
   (104, 14, 104, 20, 440, 0), (105, 15, 105, 2, 1600, 0), (106, 16, 106, 10, 300, 0), (107, 17, 107, 5, 1000, 0),
   (201, 21, 101, 1, 150, 0), (202, 22, 102, 4, 80, 0), (203, 22, 104, 2, 44, 0), (204, 23, 103, 1, 50, 0),
   (205, 24, 106, 1, 30, 0), (301, 31, 105, 1, 800, 0), (302, 32, 107, 1, 200, 0), (303, 33, 102, 4, 80, 0);
-insert into TraSElemCechy (TsC_TrSID, TsC_Cecha1_Kod, TsC_Cecha1_Wartosc, TsC_Cecha2_Kod, TsC_Cecha2_Wartosc) values
-  (101, 'KOLOR', 'Dąb', 'PARTIA', 'P1'), (102, 'KOLOR', 'Dąb', null, null), (103, 'TKANINA', 'Len', null, null),
-  (104, 'KOLOR', 'Orzech', null, null), (105, 'KOLOR', 'Dąb', null, null),
-  (201, 'KOLOR', 'Dąb', 'PARTIA', 'P1'), (202, 'KOLOR', 'Dąb', null, null), (203, 'KOLOR', 'Orzech', null, null),
-  (204, 'TKANINA', 'Len', null, null), (301, 'KOLOR', 'Dąb', null, null);
+insert into TraSElemCechy (TsC_TrSID, TsC_Cecha1_Kod, TsC_Cecha1_Wartosc) values
+  (101, 'KOLOR', 'Dąb'), (102, 'KOLOR', 'Dąb'), (103, 'TKANINA', 'Len'),
+  (104, 'KOLOR', 'Orzech'), (105, 'KOLOR', 'Dąb'),
+  (201, 'KOLOR', 'Dąb'), (202, 'KOLOR', 'Dąb'), (203, 'KOLOR', 'Orzech'),
+  (204, 'TKANINA', 'Len'), (301, 'KOLOR', 'Dąb');
+-- dostawa KRZ-01: druga cecha w polu 3, pole 2 puste
+update TraSElemCechy set TsC_Cecha3_Kod = 'PARTIA', TsC_Cecha3_Wartosc = 'P1' where TsC_TrSID in (101, 201);

@@ -119,7 +119,8 @@ Public Class Testy
         Dim PWP As DataRow = Tabela_SQL("select * from cdn.TraNag where TrN_TypDokumentu = 317").Rows(0)
         Assert.Equal("PWP/1/2026", PWP("TrN_NumerPelny"))
         Assert.Equal({1, 1, #12/10/2026#}, {PWP("TrN_MagZrdId"), PWP("TrN_PodID"), PWP("TrN_DataDok")})
-        'pozycje WZ i PWP z dostawami, cechami i numerem dokumentu, z którego dostawa pochodzi
+        'pozycje WZ i PWP z dostawami, cechami 1 i 2 i numerem dokumentu, z którego dostawa pochodzi;
+        'cechy z pól 1 i 3 dostawy KRZ-01 na WZ trafiają do pól 1 i 2 dostawy PWP
         Dim Pozycje = Tabela_SQL("select case when TrE_TrNId = 2 then 'WZ' when TrE_ProdTrEId is null then 'PWP' else 'PWP skladnik' end, TrE_TwrKod, TrE_IloscJM, TrE_CenaWWD, TrS_Ilosc, TrS_Wartosc," &
             " TsC_Cecha1_Kod, TsC_Cecha1_Wartosc, TsC_Cecha2_Kod, TsC_Cecha2_Wartosc, (select TrN_NumerPelny from cdn.TraSElem d join cdn.TraElem de on de.TrE_TrEID = d.TrS_TrEId" &
             " join cdn.TraNag on TrN_TrNID = de.TrE_TrNId where d.TrS_TrSID = s.TrS_TrSIdDost) from cdn.TraElem join cdn.TraSElem s on TrS_TrEId = TrE_TrEID" &
@@ -128,7 +129,7 @@ Public Class Testy
                       "PWP skladnik OPARCIE 1.0000  1.0000 30.00     PZ/1/2026",
                       "PWP skladnik SIEDZ 1.0000  1.0000 50.00 TKANINA Len   PZ/1/2026",
                       "WZ KRZ-01 1.0000 80.00 1.0000 80.00 KOLOR Dąb PARTIA P1 PWP/1/2026",
-                      "WZ KRZ-01 1.0000 250.00 1.0000 150.00 KOLOR Dąb PARTIA P1 PZ/1/2026",
+                      "WZ KRZ-01 1.0000 250.00 1.0000 150.00 KOLOR Dąb   PZ/1/2026",
                       "WZ NOGA 6.0000 35.00 2.0000 44.00 KOLOR Orzech   PZ/1/2026",
                       "WZ NOGA 6.0000 35.00 4.0000 80.00 KOLOR Dąb   PZ/1/2026"}, Pozycje)
         Assert.Equal(1L, Wartosc("select count(*) from cdn.ProdReceptury where PdR_TwrId = 1 and PdR_Kod = 'JK_WZ_PWP' and PdR_Domyslna = 1"))

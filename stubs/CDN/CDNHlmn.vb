@@ -129,7 +129,7 @@ Namespace CDNHlmn
             Dok = pDok
             Dostawy = New Kolekcja(Of DostawaElem)(AddressOf Nowa_Dostawa)
             For Each d As DataRow In Sesja.Tabela("TraSElem").Select("TrS_TrEId = " & ID)
-                Dostawy.Lista.Add(If(TypeOf Me Is ProdElement, New DostawaSkladnik(Me, d), New DostawaElem(Me, d)))
+                Dostawy.Lista.Add(Dostawa_Z(d))
             Next
             ProdElementy = New Kolekcja(Of ProdElement)(Function() New ProdElement(Dok, Sesja.Nowy_Wiersz("TraElem", "TrE_TrNId", Dok.W(0), "TrE_ProdTrEId", ID)))
             For Each p As DataRow In Sesja.Tabela("TraElem").Select("TrE_ProdTrEId = " & ID)
@@ -141,7 +141,12 @@ Namespace CDNHlmn
         Private Function Nowa_Dostawa() As DostawaElem
             Dim w As DataRow = Sesja.Nowy_Wiersz("TraSElem", "TrS_TrEId", ID, "TrS_Ilosc", 0)
             w("TrS_TrSIdDost") = w(0)
-            Return If(TypeOf Me Is ProdElement, New DostawaSkladnik(Me, w), New DostawaElem(Me, w))
+            Return Dostawa_Z(w)
+        End Function
+
+        'dostawa z wiersza cdn.TraSElem; składnik PWP ma dostawy DostawaSkladnik
+        Private Function Dostawa_Z(pW As DataRow) As DostawaElem
+            Return If(TypeOf Me Is ProdElement, New DostawaSkladnik(Me, pW), New DostawaElem(Me, pW))
         End Function
 
         Public ReadOnly Property ID As Integer

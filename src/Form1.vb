@@ -498,6 +498,7 @@ Public Class Form1
 
                 Catch ex As Exception
                     oo()
+                    Throw
                 End Try
 
                 Form_Status_Dodaj_Opis_Debug("kasowanie poprzednich pozycji receptury...", False, "", False)
@@ -752,14 +753,19 @@ Public Class Form1
                         End If
                     Next
                 End If
-                ' Saving needs both a main row and at least one checked row. Both flags change
-                ' only in this handler.
+                ' Saving needs both a main row and at least one checked row. Both flags are set
+                ' only in this handler; a reload of the rows clears them.
                 Button_Zapisz.Enabled = Czy_Jest_Wybrany_TwrGlowny And Czy_Jest_Wybrany_Twr
 
             End If
         End If
 
 
+    End Sub
+    Private Sub DGV_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles DGV.DataBindingComplete
+        ' Reloaded rows carry no main flag and no tick, so neither choice survives a reload.
+        If e.ListChangedType <> ComponentModel.ListChangedType.Reset Then Exit Sub
+        Czy_Jest_Wybrany_TwrGlowny = False : Czy_Jest_Wybrany_Twr = False : Button_Zapisz.Enabled = False
     End Sub
     Private Sub DGV_RowPrePaint(sender As Object, e As DataGridViewRowPrePaintEventArgs) Handles DGV.RowPrePaint
 

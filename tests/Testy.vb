@@ -76,6 +76,13 @@ Public Class Testy
         Kliknij(f.DGV, "TwrGlowny", 1)
         Kliknij(f.DGV, "Column_CheckBox", 3)
         Assert.False(f.Button_Zapisz.Enabled)
+        'po przeładowaniu wierszy (wybór w liście) nie ma już towaru głównego ani zaznaczeń
+        Kliknij(f.DGV, "Column_CheckBox", 3)
+        Assert.True(f.Button_Zapisz.Enabled)
+        f.DGV_DOK.CurrentCell = f.DGV_DOK.Rows(Wiersz(f.DGV_DOK, "TrN_NumerPelny", "WZ/2/2026")).Cells("TrN_NumerPelny")
+        Assert.False(f.Button_Zapisz.Enabled)
+        Kliknij(f.DGV, "Column_CheckBox", 2)
+        Assert.False(f.Button_Zapisz.Enabled)
     End Sub
 
     'towar główny KRZ-01 i zaznaczone SIEDZ i OPARCIE na WZ/1/2026
@@ -145,6 +152,15 @@ Public Class Testy
         Assert.EndsWith(Blad.Text & vbCrLf, IO.File.ReadAllText(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JK_Bledy.log")))
         Assert.Null(JK_Module_Optima.JK_OPT_Login)
         Assert.Equal({"PZ/1/2026", "WZ/2/2026"}, Kolumna(f.DGV_DOK, "TrN_NumerPelny"))
+    End Sub
+
+    <Fact>
+    Public Sub J9_Blad_przy_towarze_PWP_przerywa_generowanie_zanim_zmieni_WZ()
+        Dim f = Wybor_Do_Generowania()
+        Tabela_SQL("insert into cdn.ProdReceptury values (2, 1, 'STD', 'Krzesło', 1); delete from cdn.Towary where Twr_TwrID = 1")
+        Generuj_Z_Licencja(f)
+        Assert.Contains(Form_Status_Formatka.Lista.Items.Cast(Of ListViewItem), Function(i) i.ForeColor = Color.Red AndAlso i.Text.Contains("Twr_TwrID = 1"))
+        Assert.Equal(4L, Wartosc("select count(*) from cdn.TraElem where TrE_TrNId = 2"))
     End Sub
 
 End Class

@@ -299,11 +299,9 @@ Public Class Form1
         JKDGV.Ukryj_Menu("TSMI_Cells_DodajKopie")
         JKDGV.Ukryj_Menu("TSMI_Cells_Edytuj")
 
-        Dim pK As New JK_Bibliotekax_4.JKDGV_Class.Kolumny_Class
-        pK = pKolumny
         ' Every row starts with the "not main" icon. Selection is tracked in the cell Tag, not in
         ' the image.
-        pK.Zmien_Parametry_Kolumny(DGV, "TwrGlowny", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, My.Resources.Resources.ZAMKNIJ_16x16, False, Nothing, Nothing)
+        pKolumny.Zmien_Parametry_Kolumny(DGV, "TwrGlowny", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, My.Resources.Resources.ZAMKNIJ_16x16, False, Nothing, Nothing)
 
         JKDGV.Odswiez_DGV(True, Nothing, False)
 
@@ -380,17 +378,16 @@ Public Class Form1
         JK_Powiedz(True) : TS_ProgressBar.Visible = True : TSL_Status.Visible = True
         TSL_Status.Text = "Rozpoczynam generowanie danych..."
         Form_Status_Kasuj_Poprzedne_Statusy()
-        Dim pS As String = "KB;HA+"
         Dim aAppOptima As New CDNBase.ApplicationClass
         ' Everything below runs only after a successful login. Wylogowanie runs after the Try
         ' whether the run succeeded or failed.
-        If JK_CDN_Logowanie_OPT(pS, Nothing, aAppOptima, JK_OPT_Login, False, Nothing, False) = True Then 'profil pracownika bez sprawdzania 
+        If JK_CDN_Logowanie_OPT("KB;HA+", Nothing, aAppOptima, JK_OPT_Login, False, Nothing, False) = True Then 'profil pracownika bez sprawdzania 
 
             Try
                 Dim _Optima As CDNBase.AdoSessionClass = JK_OPT_Login.CreateSession()
                 Dim DokMag As CDNHlmn.DokumentyHaMag = DirectCast(_Optima.CreateObject("CDN.DokumentyHaMag"), CDNHlmn.DokumentyHaMag)
                 Dim Doc_WZ As CDNHlmn.DokumentHaMag = DirectCast(DokMag.Item("Trn_TrnID = " & Current_WZ_TrnID), CDNHlmn.DokumentHaMag)
-                Dim Elem_WZ As New CDNHlmn.ElementHaMag
+                Dim Elem_WZ As CDNHlmn.ElementHaMag = Nothing
 
                 For Each Row As DataGridViewRow In DGV.Rows
                     ' Tag is set only by the click handler, which keeps at most one row True. The
@@ -481,9 +478,7 @@ Public Class Form1
 
                 ' If several default recipes exist, the first row returned is used.
                 Dim PdR_PdRId As Integer = Tabela_Recepta.Rows(0)("PdR_PdRId")
-                Dim Elem_PWP_New As New CDNHlmn.ElementHaMag
-
-                Elem_PWP_New = DirectCast(Doc_PWP.Elementy.AddNew, CDNHlmn.ElementHaMag)
+                Dim Elem_PWP_New As CDNHlmn.ElementHaMag = DirectCast(Doc_PWP.Elementy.AddNew, CDNHlmn.ElementHaMag)
                 ' One produced unit per run. The components keep their full quantities. For
                 ' example, three checked rows of 2, 5 and 1 give one receipt line of quantity 1
                 ' with three components.
@@ -491,9 +486,7 @@ Public Class Form1
 
                 Try
 
-                    Dim o_Towary = _Optima_PWP.CreateObject("CDN.Towary")
-                    Dim Towary_Element = o_Towary.Item(" Twr_TwrID = " & Val_TwrId)
-                    Elem_PWP_New.Towar = Towary_Element
+                    Elem_PWP_New.Towar = _Optima_PWP.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & Val_TwrId)
                     Elem_PWP_New.RecepturaID = PdR_PdRId
 
                 Catch ex As Exception
@@ -541,7 +534,6 @@ Public Class Form1
 
                 Form_Status_Dodaj_Opis_Debug("uzupełnienie cech w PWP wybranej pozycji WZ...", False, "", False)
 
-                Dim SubElement As Object = Elem_PWP_New.CechyDlaDostawy
                 Elem_PWP_New.WyborDostaw = 1
                 'dostawy musza być ustawione po wybraniu cechy jako linku... 
                 Elem_PWP_New.UstawDostawy()

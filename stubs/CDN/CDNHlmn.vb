@@ -118,11 +118,6 @@ Namespace CDNHlmn
         Public Dostawy As Kolekcja(Of DostawaElem)
         Public ProdElementy As Kolekcja(Of ProdElement)
         Public RecepturaID, WyborDostaw As Integer
-        Public CechyDlaDostawy As Object
-
-        Public Sub New()
-            MyBase.New(Nothing, Nothing)
-        End Sub
 
         Friend Sub New(pDok As DokumentHaMag, pW As DataRow)
             MyBase.New(pDok.Sesja, pW)

@@ -228,7 +228,7 @@ Public Class Form1
                            .DGV_CellAlignment = DataGridViewContentAlignment.MiddleLeft,
                            .DGV_ColumnHeaderText = "Cecha " & i,
                            .DGV_Display_Format = "",
-                           .DGV_DomyslnieWidoczna = IIf(i <= 3, True, False),
+                           .DGV_DomyslnieWidoczna = i <= 3,
                            .DGV_TylkoDoOdczytu = True,
                            .DGV_ToolTipText = "",
                            .DGV_WrapMode = True,
@@ -385,15 +385,15 @@ Public Class Form1
 
             Try
                 Dim _Optima As CDNBase.AdoSessionClass = JK_OPT_Login.CreateSession()
-                Dim DokMag As CDNHlmn.DokumentyHaMag = DirectCast(_Optima.CreateObject("CDN.DokumentyHaMag"), CDNHlmn.DokumentyHaMag)
-                Dim Doc_WZ As CDNHlmn.DokumentHaMag = DirectCast(DokMag.Item("Trn_TrnID = " & Current_WZ_TrnID), CDNHlmn.DokumentHaMag)
+                Dim DokMag As CDNHlmn.DokumentyHaMag = _Optima.CreateObject("CDN.DokumentyHaMag")
+                Dim Doc_WZ As CDNHlmn.DokumentHaMag = DokMag.Item("Trn_TrnID = " & Current_WZ_TrnID)
                 Dim Elem_WZ As CDNHlmn.ElementHaMag = Nothing
 
                 For Each Row As DataGridViewRow In DGV.Rows
                     ' Tag is set only by the click handler, which keeps at most one row True. The
                     ' loop stops at the first match.
                     If Row.Cells("TwrGlowny").Tag = True Then
-                        Elem_WZ = DirectCast(Doc_WZ.Elementy.Item(" Tre_TreID = " & Row.Cells("Tre_TreID").Value), CDNHlmn.ElementHaMag)
+                        Elem_WZ = Doc_WZ.Elementy.Item(" Tre_TreID = " & Row.Cells("Tre_TreID").Value)
                         Exit For
                     End If
                 Next
@@ -439,7 +439,7 @@ Public Class Form1
                     ' The recipe is added in its own session, so this Save commits only the recipe
                     ' and not the note or the receipt.
                     Dim o_Towary As CDNTwrb1.Towar = o_Session.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & Val_TwrId)
-                    Dim o_Receptura As CDNTwrb1.Receptura = DirectCast(o_Towary.RecepturyColl.AddNew, CDNTwrb1.Receptura)
+                    Dim o_Receptura As CDNTwrb1.Receptura = o_Towary.RecepturyColl.AddNew
                     o_Receptura.Kod = "JK_WZ_PWP"
                     o_Receptura.Nazwa = "Receptura dodana przez JK_WZ_PWP"
                     o_Receptura.Domyslna = 1
@@ -455,8 +455,8 @@ Public Class Form1
                 ' The receipt gets a session separate from the note, so each Save commits only its
                 ' own document.
                 Dim _Optima_PWP As CDNBase.AdoSessionClass = JK_OPT_Login.CreateSession()
-                Dim DokMag_PWP As CDNHlmn.DokumentyHaMag = DirectCast(_Optima_PWP.CreateObject("CDN.DokumentyHaMag"), CDNHlmn.DokumentyHaMag)
-                Dim Doc_PWP As CDNHlmn.DokumentHaMag = DirectCast(DokMag_PWP.AddNew, CDNHlmn.DokumentHaMag)
+                Dim DokMag_PWP As CDNHlmn.DokumentyHaMag = _Optima_PWP.CreateObject("CDN.DokumentyHaMag")
+                Dim Doc_PWP As CDNHlmn.DokumentHaMag = DokMag_PWP.AddNew
                 Doc_PWP.Rodzaj = 317000
                 Doc_PWP.TypDokumentu = 317
                 Doc_PWP.TypSubElementu = 2       'żeby podstawiala
@@ -478,7 +478,7 @@ Public Class Form1
 
                 ' If several default recipes exist, the first row returned is used.
                 Dim PdR_PdRId As Integer = Tabela_Recepta.Rows(0)("PdR_PdRId")
-                Dim Elem_PWP_New As CDNHlmn.ElementHaMag = DirectCast(Doc_PWP.Elementy.AddNew, CDNHlmn.ElementHaMag)
+                Dim Elem_PWP_New As CDNHlmn.ElementHaMag = Doc_PWP.Elementy.AddNew
                 ' One produced unit per run. The components keep their full quantities. For
                 ' example, three checked rows of 2, 5 and 1 give one receipt line of quantity 1
                 ' with three components.
@@ -592,7 +592,7 @@ Public Class Form1
                 'dodanie produktów receptury
                 For Each _Element_WZ As KeyValuePair(Of Integer, JK_Bibliotekax_4.JKDGV_Class.JK_Dictionary_DataGridViewRow.DataGridViewRow_DataRow_Class) In Lista_Elementow_WZ_Selected
 
-                    Dim ProdElement As CDNHlmn.ProdElement = DirectCast(Elem_PWP_New.ProdElementy.AddNew, CDNHlmn.ProdElement)
+                    Dim ProdElement As CDNHlmn.ProdElement = Elem_PWP_New.ProdElementy.AddNew
                     ProdElement.Towar = _Optima_PWP.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & DGV.Rows(_Element_WZ.Key).Cells("Tre_TwrID").Value)
                     ProdElement.JM = DGV.Rows(_Element_WZ.Key).Cells("Tre_JM").Value
                     ' TrS_Ilosc is the quantity of this delivery row, not of the whole note line.
@@ -634,7 +634,7 @@ Public Class Form1
                 'po zapisie jest pozycja PWP.. 
                 'dodanie zbiorczej pozycji WZ 
 
-                Dim New_Elem_WZ As CDNHlmn.ElementHaMag = DirectCast(Doc_WZ.Elementy.AddNew, CDNHlmn.ElementHaMag)
+                Dim New_Elem_WZ As CDNHlmn.ElementHaMag = Doc_WZ.Elementy.AddNew
                 New_Elem_WZ.Towar = _Optima.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & Val_TwrId)
 
                 ' This matches the receipt quantity, so the note gets exactly the one unit just

@@ -438,8 +438,8 @@ Public Class Form1
                     Dim o_Session As AdoSessionClass = JK_OPT_Login.CreateSession
                     ' The recipe is added in its own session, so this Save commits only the recipe
                     ' and not the note or the receipt.
-                    Dim o_Towary As CDNTwrb1.Towar = o_Session.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & Val_TwrId)
-                    Dim o_Receptura As CDNTwrb1.Receptura = o_Towary.RecepturyColl.AddNew
+                    Dim o_Towar As CDNTwrb1.Towar = o_Session.CreateObject("CDN.Towary").Item(" Twr_TwrID = " & Val_TwrId)
+                    Dim o_Receptura As CDNTwrb1.Receptura = o_Towar.RecepturyColl.AddNew
                     o_Receptura.Kod = "JK_WZ_PWP"
                     o_Receptura.Nazwa = "Receptura dodana przez JK_WZ_PWP"
                     o_Receptura.Domyslna = 1

@@ -4,7 +4,7 @@ Imports Xunit
 Public Class Testy
 
     <Fact>
-    Public Sub J1_Start_pokazuje_liste_dokumentow_i_przypomnienie_ktore_samo_sie_zamyka()
+    Public Sub Start_pokazuje_liste_dokumentow_i_przypomnienie_ktore_samo_sie_zamyka()
         Dim Czas As Stopwatch = Stopwatch.StartNew
         Dim f = Start(pZamknij_Przypomnienie:=False)
         Assert.True(Czas.Elapsed.TotalSeconds >= 5)
@@ -16,7 +16,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J2_Wybor_dokumentu_pokazuje_jego_dostawy_z_cechami()
+    Public Sub Wybor_dokumentu_pokazuje_jego_dostawy_z_cechami()
         Dim f = Start()
         f.DGV_DOK.CurrentCell = f.DGV_DOK.Rows(Wiersz(f.DGV_DOK, "TrN_NumerPelny", "WZ/1/2026")).Cells("TrN_NumerPelny")
         Assert.Equal({"KRZ-01", "NOGA", "NOGA", "OPARCIE", "SIEDZ"}, Kolumna(f.DGV, "Tre_TwrKod"))
@@ -24,7 +24,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J3_Dokument_z_linii_polecen_zwija_liste_i_zostaje_przy_wyborze()
+    Public Sub Dokument_z_linii_polecen_zwija_liste_i_zostaje_przy_wyborze()
         Dim f = Start("3")
         Assert.True(f.SplitContainer1.Panel1Collapsed)
         Assert.Equal({"BLAT", "NOGA", "STOL"}, Kolumna(f.DGV, "Tre_TwrKod"))
@@ -33,7 +33,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J4_Kolumny_ukryte_mozna_pokazac_a_zablokowanych_nie_ma_w_menu()
+    Public Sub Kolumny_ukryte_mozna_pokazac_a_zablokowanych_nie_ma_w_menu()
         Dim f = Start("2")
         Dim Menu As ToolStripItemCollection = f.DGV.ContextMenuStrip.Items
         Assert.False(f.DGV.Columns("TrE_CenaWWD").Visible)
@@ -49,7 +49,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J5_Odswiez_pokazuje_zmiany_z_bazy()
+    Public Sub Odswiez_pokazuje_zmiany_z_bazy()
         Dim f = Start("3")
         Tabela_SQL("insert into cdn.TraElem (TrE_TrEID, TrE_TrNId, TrE_TwrKod) values (34, 3, 'OPARCIE'); insert into cdn.TraSElem (TrS_TrSID, TrS_TrEId) values (304, 34);" &
                    "insert into cdn.TraNag (TrN_TrNID, TrN_NumerPelny) values (4, 'WZ/3/2026')")
@@ -59,7 +59,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J6_Towar_glowny_i_zaznaczony_wiersz_wlaczaja_generowanie()
+    Public Sub Towar_glowny_i_zaznaczony_wiersz_wlaczaja_generowanie()
         Dim f = Start("2")
         Dim OK As Byte() = JK_Image_To_Byte_Array(JK_WZ_PWP.My.Resources.Resources.OK_16x16)
         Dim ZAMKNIJ As Byte() = JK_Image_To_Byte_Array(JK_WZ_PWP.My.Resources.Resources.ZAMKNIJ_16x16)
@@ -105,7 +105,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J7_Wersja_demo_nie_zmienia_dokumentow()
+    Public Sub Wersja_demo_nie_zmienia_dokumentow()
         Dim f = Wybor_Do_Generowania()
         Assert.Contains("Wersja demo nie generuje dokumentów!", Komunikat(Sub() f.Button_Zapisz.PerformClick()))
         Assert.Equal(3L, Wartosc("select count(*) from cdn.TraNag"))
@@ -113,7 +113,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J8_Generowanie_tworzy_PWP_i_zamienia_pozycje_WZ()
+    Public Sub Generowanie_tworzy_PWP_i_zamienia_pozycje_WZ()
         Dim f = Wybor_Do_Generowania()
         Generuj_Z_Licencja(f)
         Dim Statusy = Form_Status_Formatka.Lista.Items.Cast(Of ListViewItem)
@@ -143,7 +143,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J9_Blad_generowania_pokazuje_przyczyne_i_program_dziala_dalej()
+    Public Sub Blad_generowania_pokazuje_przyczyne_i_program_dziala_dalej()
         Dim f = Wybor_Do_Generowania()
         Tabela_SQL("delete from cdn.TraNag where TrN_TrNID = 2")
         Generuj_Z_Licencja(f)
@@ -155,7 +155,7 @@ Public Class Testy
     End Sub
 
     <Fact>
-    Public Sub J9_Blad_przy_towarze_PWP_przerywa_generowanie_zanim_zmieni_WZ()
+    Public Sub Blad_przy_towarze_PWP_przerywa_generowanie_zanim_zmieni_WZ()
         Dim f = Wybor_Do_Generowania()
         Tabela_SQL("insert into cdn.ProdReceptury values (2, 1, 'STD', 'Krzesło', 1); delete from cdn.Towary where Twr_TwrID = 1")
         Generuj_Z_Licencja(f)
